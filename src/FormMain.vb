@@ -163,7 +163,6 @@ Partial Public Class FormMain
                 Else
                     If pnlGraphWrapper.Name.ToString().StartsWith("pnlTopYardPartGraph_") Then
                         pnlGraphWrapper.Height = ypHeight
-                        pnlGraphWrapper.Width = pnlYardPartWrapper.Width - axisVWidth
                     Else
                         If pnlGraphWrapper.Name.ToString().StartsWith("pnlBottomYardPartGraph_") Then
                             pnlGraphWrapper.Height = ypHeight
