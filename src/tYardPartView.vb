@@ -161,7 +161,8 @@ Public Class tYardPartView
 
     Protected Overrides Sub Dispose(ByVal disposing As Boolean)
         Try
-            For Each control As Control In Me.Controls
+            ' A disposed control leaves Controls, so the loop walks a snapshot.
+            For Each control As Control In Me.Controls.Cast(Of Control)().ToList()
                 control.Dispose()
             Next control
             Me.Controls.Clear()
