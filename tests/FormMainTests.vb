@@ -82,7 +82,7 @@ Public Class FormMainTests
                     Assert.Equal(bars, values.Count)
                 Next
                 Assert.Equal(bars, series.FillStyles.Count)
-                Assert.True(chart.Axis(StandardAxis.Depth).ScaleConfigurator.Invert)
+                Assert.Equal(Not v.SubPile.IsInTopYardPart, chart.Axis(StandardAxis.Depth).ScaleConfigurator.Invert)
             Next
             ' The last bar of subP3 stands at x 200 and y 40: red 120 + 3.1875 * 40 rounds to 248.
             Dim lastStyle = ChartControlOf(SubPileViews(form)(2)).Panels(0).Series(0).FillStyles(4099)
