@@ -97,9 +97,8 @@ Public Class tGraphPanel
 
                 If Not (Me.TopYardPartView Is Nothing) Then
                     Dim sp As tSubPile = Me.TopYardPartView.SelectFirstSubpile()
-                    ' The setter reads this getter again to compare, so this only ends once
-                    ' TopYardPartView.SelectedSubpile is non-Nothing.
-                    SelectedSubpile = sp ' recursive, now will do another branch, gp.SelectedSubpile != null
+                    ' Inside the getter this sets the value it returns; it does not call the setter.
+                    SelectedSubpile = sp
                     ' fTopYPView was filled by the TopYardPartView calls above.
                     fSelectedSPView = DirectCast(fTopYPView.GetSubPileViewFromSubPile(sp), tSubPileView)
                     Return sp
@@ -196,7 +195,8 @@ Public Class tGraphPanel
             End If
 
             Dim ctl As Control
-            For Each ctl In Me.Controls
+            ' A disposed child leaves Controls, so the loop walks a snapshot.
+            For Each ctl In Me.Controls.Cast(Of Control)().ToList()
                 ' Each child is disposed in its own Try, so one failure does not stop the rest.
                 Try
                     ctl.Dispose()

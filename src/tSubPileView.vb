@@ -192,9 +192,9 @@ Public Class tSubPileView
 
 
             Dim relativeHeight As Integer = CInt(fSubPile.Parent.DimMinZ.Value)
-            ' Int32.Parse throws unless the value converts to integer text. The +2 is headroom:
+            ' CInt rounds a fractional maximum as it does the minimum. The +2 is headroom:
             ' with min 0 and max 10, the axis runs from 0 to 12 and the height is 12.
-            Dim intMaxZValue As Integer = CType(Int32.Parse(fSubPile.Parent.DimMaxZ.Value) + 2, Integer)
+            Dim intMaxZValue As Integer = CType(CInt(fSubPile.Parent.DimMaxZ.Value) + 2, Integer)
 
             fChart = New Nevron.Chart.NCartesianChart()
             fChartControl.Panels.Add(fChart)
@@ -252,14 +252,23 @@ Public Class tSubPileView
 
 
     ''' <summary>
-    ''' Worker body. It holds the chart lock for the whole run. A caught exception is swallowed and
-    ''' still reaches the done flag below.
+    ''' Worker body. Once the view has a window, the run is handed to the UI thread, which paints and
+    ''' resizes the chart. It holds the chart lock for the whole run. A caught exception is
+    ''' swallowed and still reaches the done flag below.
     ''' </summary>
     Protected Sub UpdateGraphThreadPayload()
+        If InvokeRequired Then
+            Try
+                Invoke(New MethodInvoker(AddressOf UpdateGraphThreadPayload))
+            Catch ex As Exception
+
+            End Try
+            Return
+        End If
         SyncLock fLockForChart
             Try
                 If ParentYP Is Nothing OrElse ParentYP.ParentGP Is Nothing Then
-                    Return
+                    Exit Try
                 End If
                 Dim parentGP As tGraphPanel = ParentYP.ParentGP
 

@@ -90,12 +90,13 @@ Public Class tYardPartView
         End Get
         Set(ByVal value As tYardPart)
             ' Assigning an equal yard part keeps the existing views. The removal loop walks a
-            ' snapshot, so changing Controls does not disturb it.
+            ' snapshot, so changing Controls does not disturb it, and disposes the old views.
             If value <> fYardPart Then
                 fYardPart = value
 
                 For Each spv As tSubPileView In GetSubPileViewsAsList()
                     RemoveSubPileView(spv)
+                    spv.Dispose()
                 Next
 
                 If fYardPart IsNot Nothing Then
@@ -133,6 +134,9 @@ Public Class tYardPartView
             If fYardPart.SelectedSubPile IsNot Nothing Then oldSelectedSubpileV = GetSubPileViewFromSubPile(fYardPart.SelectedSubPile)
             fYardPart.SelectedSubPile = value
             If oldSelectedSubpileV IsNot Nothing Then oldSelectedSubpileV.Invalidate()
+            Dim newSelectedSubpileV As tSubPileView = Nothing
+            If fYardPart.SelectedSubPile IsNot Nothing Then newSelectedSubpileV = GetSubPileViewFromSubPile(fYardPart.SelectedSubPile)
+            If newSelectedSubpileV IsNot Nothing Then newSelectedSubpileV.Invalidate()
         End Set
     End Property
 

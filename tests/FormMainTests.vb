@@ -38,6 +38,16 @@ Public Class FormMainTests
         Return view.Controls.OfType(Of NChartControl)().Single()
     End Function
 
+    ''' <summary>
+    ''' A yard part ten cells wide with one sub-pile, built as CreateGraphLayout builds its own.
+    ''' </summary>
+    Private Shared Function OneSubPileYardPart(ByVal id As String, ByVal maxZ As String) As tYardPart
+        Dim yp As New tYardPart(id, 1, id, "", True, New tValue("0", ""), New tValue("0", ""), New tValue("0", ""), _
+                                New tValue("10", ""), New tValue("40", ""), New tValue(maxZ, ""), "", "")
+        yp.SubPiles.Add(New tSubPile(id & "SP", id & "SP", "sub-pile", New tCell(0, 0, 0, 0), New tCell(0, 10, 40, 0), yp))
+        Return yp
+    End Function
+
     Private Shared Sub ClickChart(ByVal view As tSubPileView)
         GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic) _
             .Invoke(ChartControlOf(view), New Object() {EventArgs.Empty})
@@ -63,6 +73,11 @@ Public Class FormMainTests
                 Assert.Equal(Color.Black.ToArgb(), v.BackColor.ToArgb())
             Next
         End Using
+
+        ' A yard part whose top is no whole number still gets its view.
+        Using view As New tSubPileView(OneSubPileYardPart("half", "12.5").SubPiles(0))
+            Assert.Equal(14.0F, ChartControlOf(view).Panels(0).Height)
+        End Using
     End Sub
 
     <Fact>
@@ -87,6 +102,33 @@ Public Class FormMainTests
             ' The last bar of subP3 stands at x 200 and y 40: red 120 + 3.1875 * 40 rounds to 248.
             Dim lastStyle = ChartControlOf(SubPileViews(form)(2)).Panels(0).Series(0).FillStyles(4099)
             Assert.Equal(Color.FromArgb(255, 248, 200, 0), lastStyle.Color)
+
+            ' A run without a graph panel still lets the next update start a worker.
+            Dim ypView As tYardPartView = form.TGraphPanel1.TopYardPartView
+            Dim first As tSubPileView = SubPileViews(form)(0)
+            Dim firstSeries As NRangeSeries = ChartControlOf(first).Panels(0).Series(0)
+            Threading.Thread.Sleep(100)
+            ypView.ParentGP = Nothing
+            first.UpdateGraph()
+            Threading.Thread.Sleep(100)
+            ypView.ParentGP = form.TGraphPanel1
+            firstSeries.Values.Clear()
+            Dim refillDeadline As Date = Date.Now.AddSeconds(5)
+            While firstSeries.Values.Count = 0 AndAlso Date.Now < refillDeadline
+                first.UpdateGraph()
+                Threading.Thread.Sleep(20)
+            End While
+            Assert.Equal(2091, firstSeries.Values.Count)
+
+            ' Once the chart has a window, the worker's refresh reaches it on the UI thread.
+            form.Show()
+            Pump(form)
+            Dim refreshedOn As New Concurrent.ConcurrentBag(Of Integer)()
+            AddHandler ChartControlOf(first).Invalidated, Sub(sender, e) refreshedOn.Add(Threading.Thread.CurrentThread.ManagedThreadId)
+            first.UpdateGraph()
+            Pump(form)
+            Assert.NotEmpty(refreshedOn)
+            Assert.All(refreshedOn, Sub(id) Assert.Equal(Threading.Thread.CurrentThread.ManagedThreadId, id))
         End Using
     End Sub
 
@@ -155,6 +197,20 @@ Public Class FormMainTests
         Assert.True(ypView.IsDisposed)
         Assert.All(views, Sub(v) Assert.True(v.IsDisposed))
         Assert.All(charts, Sub(c) Assert.True(c.IsDisposed))
+
+        ' A graph panel disposes every control it holds.
+        Dim gpWithTwo As New tGraphPanel()
+        gpWithTwo.Controls.AddRange(New Control() {New Panel(), New Panel()})
+        Dim held As List(Of Control) = gpWithTwo.Controls.Cast(Of Control)().ToList()
+        gpWithTwo.Dispose()
+        Assert.All(held, Sub(c) Assert.True(c.IsDisposed))
+
+        ' Views that a new yard part replaces are disposed too.
+        Using ypv As New tYardPartView(OneSubPileYardPart("first", "10"))
+            Dim replaced As List(Of tSubPileView) = ypv.GetSubPileViewsAsList()
+            ypv.YardPart = OneSubPileYardPart("second", "10")
+            Assert.All(replaced, Sub(v) Assert.True(v.IsDisposed))
+        End Using
     End Sub
 
 End Class
