@@ -66,17 +66,15 @@ Public Class tSubPileView
         If ParentYP Is Nothing Then
             Return
         End If
-        Dim realWidth As Integer = CInt(ParentYP.YardPart.DimMaxX.Value - ParentYP.YardPart.DimMinX.Value)
-        Dim yardPWidth As Integer = realWidth
+        Dim yardPWidth As Integer = CInt(ParentYP.YardPart.DimMaxX.Value - ParentYP.YardPart.DimMinX.Value)
         Name = String.Format("pnlSubPile_{0}", SubPile.Name)
         Dock = DockStyle.Right
-        Dim relativeWidthOfSP As Double = CType(SubPile.CellWidth / yardPWidth, Double)
+        Dim relativeWidthOfSP As Double = SubPile.CellWidth / yardPWidth
         ' OnResize reads this ratio back as a Double.
         Tag = relativeWidthOfSP
         Width = CType(relativeWidthOfSP * ParentYP.Width, Integer)
         BorderStyle = BorderStyle.None
-        ' Must match realBorderWidth in OnPaint.
-        Padding = New Padding(7)
+        Padding = New Padding(SKIN_SUBPILE_BORDER_WIDTH)
     End Sub
 #End Region
 
@@ -139,7 +137,7 @@ Public Class tSubPileView
         End If
         ' Depth stays at 50 and width follows the control's shape. For example, a 300×150 control
         ' gives a ratio of 2 and a chart width of 100.
-        Dim newAspectRatio As Double = CType(fChartControl.Width, Double) / CType(fChartControl.Height, Double)
+        Dim newAspectRatio As Double = fChartControl.Width / fChartControl.Height
         fChart.Width = CType(newAspectRatio * 50, Single) ' top level units are centimeters
         fChart.Depth = 50 ' top level units are centimeters
     End Sub
@@ -153,9 +151,8 @@ Public Class tSubPileView
         Dim BorderColor As Color = If(IsSelected,
             Globals.SKIN_SUBPILE_SELECTED_BORDER_COLOR,
             Globals.SKIN_SUBPILE_UNSELECTED_BORDER_COLOR)
-        Dim realBorderWidth As Integer = 7
         Me.BackColor = BorderColor
-        If (Padding.All <> realBorderWidth) Then Padding = New Padding(realBorderWidth)
+        If (Padding.All <> SKIN_SUBPILE_BORDER_WIDTH) Then Padding = New Padding(SKIN_SUBPILE_BORDER_WIDTH)
     End Sub
     ''' <summary>
     ''' The chart covers the panel and takes the clicks, so they are forwarded to select the panel.
@@ -194,7 +191,7 @@ Public Class tSubPileView
             Dim relativeHeight As Integer = CInt(fSubPile.Parent.DimMinZ.Value)
             ' CInt rounds a fractional maximum as it does the minimum. The +2 is headroom:
             ' with min 0 and max 10, the axis runs from 0 to 12 and the height is 12.
-            Dim intMaxZValue As Integer = CType(CInt(fSubPile.Parent.DimMaxZ.Value) + 2, Integer)
+            Dim intMaxZValue As Integer = CInt(fSubPile.Parent.DimMaxZ.Value) + 2
 
             fChart = New Nevron.Chart.NCartesianChart()
             fChartControl.Panels.Add(fChart)
@@ -221,7 +218,7 @@ Public Class tSubPileView
             Next w
 
             ' Recomputed by OnResize on every resize.
-            Dim aspectRatio As Double = CType(fChartControl.Width, Double) / CType(fChartControl.Height, Double)
+            Dim aspectRatio As Double = fChartControl.Width / fChartControl.Height
             fChart.Width = CType(aspectRatio * 50, Single) ' top level units are centimeters
             fChart.Depth = 50 ' top level units are centimeters
 
@@ -270,7 +267,6 @@ Public Class tSubPileView
                 If ParentYP Is Nothing OrElse ParentYP.ParentGP Is Nothing Then
                     Exit Try
                 End If
-                Dim parentGP As tGraphPanel = ParentYP.ParentGP
 
                 If fRangeSeries IsNot Nothing Then
                     Dim vals As List(Of Double) = New List(Of Double)()
