@@ -65,7 +65,7 @@ Partial Public Class FormMain
         AddHandler pnlTopCaption.Resize, AddressOf PanelGraph_Resize
 
         Dim lblTopCaption As New Label()
-        lblTopCaption.Name = String.Format("{0}_{1}", "lblTopCaption", "Demo") ' some id is here
+        lblTopCaption.Name = String.Format("{0}_{1}", tGraphPanel.CAPTION_LABEL_NAME, "Demo") ' some id is here
         lblTopCaption.Dock = DockStyle.Fill
         lblTopCaption.TextAlign = ContentAlignment.MiddleCenter
         lblTopCaption.Font = captionFont
@@ -74,7 +74,7 @@ Partial Public Class FormMain
         Dim tpView As New tYardPartView(yp1, parent)
         ' This gives "pnlTopYardPartGraph_Demo". The prefix matches PanelGraph_Resize, and the
         ' name contains TopYardPart, the name TopYardPartView searches for.
-        tpView.Name = String.Format("pnl{0}Graph_{1}", "TopYardPart", "Demo") ' some id is here
+        tpView.Name = String.Format("pnl{0}Graph_{1}", tGraphPanel.TOP_YARD_PART_NAME, "Demo") ' some id is here
         tpView.Dock = DockStyle.Top
         tpView.Height = ypHeight
         tpView.Width = pnlFullView.Width - axisVWidth
@@ -144,27 +144,27 @@ Partial Public Class FormMain
 
             ' The full view sizes from its own parent. The caption and graph panels size from
             ' their grandparent, the same control CreateGraphLayout measured.
-            If pnlGraphWrapper.Name.ToString().StartsWith("pnlFullView_") Then
+            If pnlGraphWrapper.Name.StartsWith("pnlFullView_") Then
                 GetGraphLayoutConstants(pnlYardPartWrapper, axisVWidth, axisHHeight, captionHeight, ypHeight, axisFont, captionFont)
             Else
                 GetGraphLayoutConstants(pnlBoundsView, axisVWidth, axisHHeight, captionHeight, ypHeight, axisFont, captionFont)
             End If
 
-            If pnlGraphWrapper.Name.ToString().StartsWith("pnlFullView_") Then
+            If pnlGraphWrapper.Name.StartsWith("pnlFullView_") Then
                 pnlGraphWrapper.Width = pnlYardPartWrapper.Width
                 pnlGraphWrapper.Height = pnlYardPartWrapper.Height
             Else
-                If pnlGraphWrapper.Name.ToString().StartsWith("pnlTopCaption_") Then
+                If pnlGraphWrapper.Name.StartsWith("pnlTopCaption_") Then
                     ' Setting Height here raises Resize again; the second pass assigns the same
                     ' value, so it settles.
                     pnlGraphWrapper.Height = captionHeight
                     ' Controls(0) is the caption label, the only child added to this panel.
                     pnlGraphWrapper.Controls(0).Font = captionFont
                 Else
-                    If pnlGraphWrapper.Name.ToString().StartsWith("pnlTopYardPartGraph_") Then
+                    If pnlGraphWrapper.Name.StartsWith("pnlTopYardPartGraph_") Then
                         pnlGraphWrapper.Height = ypHeight
                     Else
-                        If pnlGraphWrapper.Name.ToString().StartsWith("pnlBottomYardPartGraph_") Then
+                        If pnlGraphWrapper.Name.StartsWith("pnlBottomYardPartGraph_") Then
                             pnlGraphWrapper.Height = ypHeight
                             pnlGraphWrapper.Width = pnlYardPartWrapper.Width - axisVWidth
                         End If
