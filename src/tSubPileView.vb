@@ -31,7 +31,7 @@ Public Class tSubPileView
     ''' fChartControl and fChart.
     ''' </summary>
     Public Sub New(ByVal pSubPile As tSubPile, Optional ByVal pParentYP As tYardPartView = Nothing, Optional ByVal pPositionInYardPart As Integer = 0)
-        If pSubPile Is Nothing Then Throw New ArgumentNullException("subPile")
+        If pSubPile Is Nothing Then Throw New ArgumentNullException("pSubPile")
         fSubPile = pSubPile
         fParentYP = pParentYP
         fPositionInYP = pPositionInYardPart
@@ -188,7 +188,7 @@ Public Class tSubPileView
             AddHandler fChartControl.DoubleClick, AddressOf Chart_DoubleClick
 
 
-            Dim relativeHeight As Integer = CInt(fSubPile.Parent.DimMinZ.Value)
+            Dim intMinZValue As Integer = CInt(fSubPile.Parent.DimMinZ.Value)
             ' CInt rounds a fractional maximum as it does the minimum. The +2 is headroom:
             ' with min 0 and max 10, the axis runs from 0 to 12 and the height is 12.
             Dim intMaxZValue As Integer = CInt(fSubPile.Parent.DimMaxZ.Value) + 2
@@ -208,8 +208,8 @@ Public Class tSubPileView
             fChart.BoundsMode = CType(1, BoundsMode)
             fChart.Padding = New NMarginsL(0)
             fChart.Margins = New NMarginsL(0)
-            fChart.Height = intMaxZValue - relativeHeight
-            fChart.Axes(0).View = New Nevron.Chart.NRangeAxisView(New NRange1DD(relativeHeight, intMaxZValue))
+            fChart.Height = intMaxZValue - intMinZValue
+            fChart.Axes(0).View = New Nevron.Chart.NRangeAxisView(New NRange1DD(intMinZValue, intMaxZValue))
 
             ' Walls get zero width as well as being hidden, so they take no space.
             For Each w As NChartWall In fChart.Walls

@@ -115,17 +115,16 @@ Public Class tYardPart
             Return fSelectedSubPile
         End Get
         Set(pSelectedSubPile As tSubPile)
-            Dim lSelectedSubPile As tSubPile = pSelectedSubPile
             ' Reads fSubPiles rather than SubPiles, so the list is not created here. Before the
             ' list exists, any assignment clears the selection.
-            If lSelectedSubPile Is Nothing OrElse fSubPiles Is Nothing Then
+            If pSelectedSubPile Is Nothing OrElse fSubPiles Is Nothing Then
                 fSelectedSubPile = Nothing
-            ElseIf fSubPiles.Exists(Function(sp As tSubPile) sp = lSelectedSubPile) Then
+            ElseIf fSubPiles.Exists(Function(sp As tSubPile) sp = pSelectedSubPile) Then
                 ' The selection is replaced only when the name differs. A different sub-pile with
                 ' the same name keeps the old instance selected.
                 If fSelectedSubPile Is Nothing OrElse _
-                    String.Compare(lSelectedSubPile.Name, fSelectedSubPile.Name) <> 0 Then
-                    fSelectedSubPile = lSelectedSubPile
+                    String.Compare(pSelectedSubPile.Name, fSelectedSubPile.Name) <> 0 Then
+                    fSelectedSubPile = pSelectedSubPile
                 End If
             End If
         End Set

@@ -72,9 +72,9 @@ Public Class tYardPartView
     Public Function SelectFirstSubpile() As tSubPile
         If fYardPart Is Nothing Then Return Nothing
         If fYardPart.SubPiles Is Nothing OrElse fYardPart.SubPiles.Count = 0 Then Return Nothing
-        Dim spv1 As tSubPile = fYardPart.SubPiles(0)
-        SelectedSubpile = spv1
-        Return spv1
+        Dim firstSubpile As tSubPile = fYardPart.SubPiles(0)
+        SelectedSubpile = firstSubpile
+        Return firstSubpile
     End Function
 #End Region
 
