@@ -57,7 +57,7 @@ Public Class tSubPileView
     End Operator
 
 
-#Region ". td: PlaceAndResize"
+#Region ". PlaceAndResize"
     ''' <summary>
     ''' Width is this sub pile's share of the yard part span. For example, CellWidth 50 of a span of
     ''' 200 gives a ratio of 0.25, so a parent 800 pixels wide gives a width of 200.

@@ -10,7 +10,7 @@ Public Class tYardPartView
     Protected fParentGP As tGraphPanel
 #End Region
 
-#Region ". si: constructor(s)"
+#Region ". constructor(s)"
     Public Sub New(ByVal yardPart As tYardPart, Optional ByVal parentGP As tGraphPanel = Nothing)
         If yardPart Is Nothing Then Throw New ArgumentNullException("yardPart")
         fParentGP = parentGP
@@ -34,7 +34,7 @@ Public Class tYardPartView
     End Operator
 #End Region
 
-#Region ". si: ToString"
+#Region ". ToString"
     Public Overrides Function ToString() As String
         Return String.Format("{0} : {1}", Me.GetType().ToString(), If(fYardPart IsNot Nothing, fYardPart.Name, "<no yardPart>"))
     End Function
